@@ -41,8 +41,8 @@ Public Class Form1
 
     Private Sub Form1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseClick
         Dim rx, ry As Integer
-        rx = MousePosition.X - 400
-        ry = MousePosition.Y - 120
+        rx = e.X - 400
+        ry = e.Y - 100
         nx = 0
         xs = 0
         xl = 0
