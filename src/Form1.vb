@@ -231,9 +231,9 @@ Public Class Form1
     End Sub
     Private Sub MyDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim Bitmap1 As New Bitmap(543, 543)
-        ' CopyFromScreen takes screen coordinates, so the grid must be visible at that spot when
-        ' printing.
-        Dim rect As New Rectangle(403, 122, 543, 543)
+        ' CopyFromScreen takes screen coordinates, so the grid's place on the form is turned into
+        ' its place on screen, and the grid must be visible when printing.
+        Dim rect As New Rectangle(PointToScreen(New Point(400, 100)), New Size(543, 543))
         Dim graph As Graphics = Graphics.FromImage(Bitmap1)
         graph.CopyFromScreen(rect.Location, New Point(0, 0), rect.Size)
         e.Graphics.DrawImage(Bitmap1, 100, 100)
