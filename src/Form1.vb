@@ -152,22 +152,22 @@ Public Class Form1
         If sudoku(sustep, xl, yl, xs, ys, nx, ny) <> 0 And sudoku(sustep, xl, yl, xs, ys, nx, ny) < 10 Then
             If sustep < 80 Then
                 sustep = sustep + 1
-            End If '80 is the last step taking you to 81
-            ' Each step starts as a full copy of the previous one, so undo only has to lower
-            ' sustep.
-            For i = 1 To 3
-                For j = 1 To 3
-                    For k = 1 To 3
-                        For l = 1 To 3
-                            For m = 1 To 3
-                                For p = 1 To 3
-                                    sudoku(sustep, j - 1, i - 1, l - 1, k - 1, p - 1, m - 1) = sudoku(sustep - 1, j - 1, i - 1, l - 1, k - 1, p - 1, m - 1)
+                ' Each step starts as a full copy of the previous one, so undo only has to lower
+                ' sustep. A choice at step 80 works in place.
+                For i = 1 To 3
+                    For j = 1 To 3
+                        For k = 1 To 3
+                            For l = 1 To 3
+                                For m = 1 To 3
+                                    For p = 1 To 3
+                                        sudoku(sustep, j - 1, i - 1, l - 1, k - 1, p - 1, m - 1) = sudoku(sustep - 1, j - 1, i - 1, l - 1, k - 1, p - 1, m - 1)
+                                    Next
                                 Next
                             Next
                         Next
                     Next
                 Next
-            Next
+            End If '80 is the last step taking you to 81
             ' Adding 10 keeps the digit readable (minus 10), while the test for values below 10 in
             ' numberselected and checkselection stops it from being selected again.
             sudoku(sustep, xl, yl, xs, ys, nx, ny) = sudoku(sustep, xl, yl, xs, ys, nx, ny) + 10 ' whenever it is more than 9 it holds the number selected by the user
@@ -243,8 +243,9 @@ Public Class Form1
         Dim sp, numberofc As Byte
         numberofc = 0
         ' Each cell with a single open candidate gets selected, which can leave new single
-        ' candidates elsewhere. The loop runs again only when numberofc is 0 after the last cell.
+        ' candidates elsewhere. The loop runs again until a pass selects nothing.
         While numberofc = 0
+            numberofc = 1
             For i = 0 To 2
                 For j = 0 To 2
                     For k = 0 To 2
@@ -271,8 +272,6 @@ Public Class Form1
                             If c = 8 And sp < 10 Then
                                 numberselected()
                                 numberofc = 0
-                            Else
-                                numberofc = 1
                             End If
                         Next
                     Next
