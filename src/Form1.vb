@@ -236,6 +236,7 @@ Public Class Form1
         Dim rect As New Rectangle(PointToScreen(New Point(400, 100)), New Size(543, 543))
         Dim graph As Graphics = Graphics.FromImage(Bitmap1)
         graph.CopyFromScreen(rect.Location, New Point(0, 0), rect.Size)
+        graph.Dispose()
         e.Graphics.DrawImage(Bitmap1, 100, 100)
     End Sub
 
