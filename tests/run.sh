@@ -17,6 +17,7 @@ lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -P /usr/share/ppd/
 lpoptions -d PDF >/dev/null
 Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
 xvfb=$!
-trap 'kill $xvfb 2>/dev/null' EXIT
+trap 'kill $xvfb 2>/dev/null; wait $xvfb' EXIT
 dotnet build tests
+for i in $(seq 30); do [ -e /tmp/.X11-unix/X99 ] && break; sleep 1; done
 DISPLAY=:99 mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe" tests/bin/Debug/net48/Windowsform2.Tests.dll
