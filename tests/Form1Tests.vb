@@ -189,6 +189,17 @@ Public Class Form1Tests
         Dim before = printed()
         Using form = ShowNew()
             Press(form, "Button3")
+            ' The page shows the grid wherever the window stands: its thick lines at 100, 280, 460
+            ' and 640 on the page.
+            form.Location = New Drawing.Point(150, 200)
+            Threading.Thread.Sleep(500)
+            Application.DoEvents()
+            Using page As New Drawing.Bitmap(700, 700), pageGraphics = Drawing.Graphics.FromImage(page)
+                GetType(Windowsform2.Form1).GetMethod("MyDoc_PrintPage", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {Nothing, New Drawing.Printing.PrintPageEventArgs(pageGraphics, Nothing, Nothing, Nothing)})
+                For Each x In {100, 280, 460, 640}
+                    Assert.True(page.GetPixel(x, 370).GetBrightness() < 0.3, $"no grid line at {x}")
+                Next
+            End Using
         End Using
         Dim waited = 0
         While printed() = before AndAlso waited < 60
