@@ -144,6 +144,10 @@ Public Class Form1
                 Next
             Next
         Next
+        blackline.Dispose()
+        printFont.Dispose()
+        printFont2.Dispose()
+        sb.Dispose()
         draw.Dispose()
     End Sub
 
