@@ -216,6 +216,7 @@ Public Class Form1
         ' ReadBytes stops at the end of the stream, so 100000000 is only an upper bound.
         r = New System.IO.BinaryReader(_assembly.GetManifestResourceStream("Windowsform2.sudoku.pdf"))
         My.Computer.FileSystem.WriteAllBytes(filepath, r.ReadBytes(100000000), True)
+        r.Close()
         Dim startInfo As New ProcessStartInfo(filepath)
         System.Diagnostics.Process.Start(startInfo)
     End Sub
