@@ -243,6 +243,7 @@ Public Class Form1
         graph.CopyFromScreen(rect.Location, New Point(0, 0), rect.Size)
         graph.Dispose()
         e.Graphics.DrawImage(Bitmap1, 100, 100)
+        Bitmap1.Dispose()
     End Sub
 
     Private Sub checkselection()
