@@ -110,12 +110,12 @@ Public Class Form1
             For b = 1 To 3
                 For c = 1 To 3
                     For d = 1 To 3
-                        Dim dummy As Byte
-                        dummy = 0
+                        Dim removed As Byte
+                        removed = 0
                         For h = 0 To 2
                             For v = 0 To 2
                                 If sudoku(sustep, b - 1, a - 1, d - 1, c - 1, v, h) = 0 Then
-                                    dummy = dummy + 1
+                                    removed = removed + 1
                                 Else
                                     hs = sudoku(sustep, b - 1, a - 1, d - 1, c - 1, v, h)
                                 End If
@@ -123,7 +123,7 @@ Public Class Form1
                         Next
                         ' Exactly eight zeros means one digit is left, and it is drawn large. Any
                         ' other count draws the 3x3 candidate grid.
-                        If dummy <> 8 Then
+                        If removed <> 8 Then
                             For j = 1 To 3
                                 For i = 1 To 3
                                     Dim kh As String
